@@ -818,14 +818,15 @@ Partial Class Form1
 
     ''' <summary>
     ''' Polls every 2 s while a window is known. GetWindowTextLength gives 0 once the window is
-    ''' gone, and the panel then exits. It also exits if that window's title becomes empty.
+    ''' gone, and the panel then closes, which saves and exits; Mono's Application.Exit would skip
+    ''' FormClosed. It also exits if that window's title becomes empty.
     ''' </summary>
     Private Sub MixWExitTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MixWExitTimer.Tick
         If mixWindow = 0 Then
         Else
             Dim x As Integer = GetWindowTextLength(mixWindow)
             If x = 0 Then
-                Application.Exit()
+                Me.Close()
             End If
         End If
     End Sub
