@@ -21,12 +21,16 @@ static int on_error(Display *d, XErrorEvent *e)
     return previous ? previous(d, e) : 0;
 }
 
+/* The handler is set at each call, as Mono may have set its own after the first. */
 static Display *display(void)
 {
-    if (!dpy) {
+    int (*current)(Display *, XErrorEvent *);
+    if (!dpy)
         dpy = XOpenDisplay(NULL);
-        previous = XSetErrorHandler(on_error);
-    }
+    current = XSetErrorHandler(on_error);
+    if (current != on_error)
+        previous = current;
+    failed = 0;
     return dpy;
 }
 
@@ -86,7 +90,6 @@ int EnumChildWindows(int hWndParent, EnumProc proc, int lParam)
 
 int SetForegroundWindow(int hwnd)
 {
-    failed = 0;
     XRaiseWindow(display(), (Window)hwnd);
     XSetInputFocus(dpy, (Window)hwnd, RevertToParent, CurrentTime);
     XSync(dpy, False);
@@ -106,7 +109,6 @@ int PostMessageA(int hwnd, int msg, int wParam, int lParam)
     ev.xclient.format = 32;
     ev.xclient.data.l[0] = XInternAtom(dpy, "WM_DELETE_WINDOW", False);
     ev.xclient.data.l[1] = CurrentTime;
-    failed = 0;
     XSendEvent(dpy, (Window)hwnd, False, NoEventMask, &ev);
     XSync(dpy, False);
     return !failed;
