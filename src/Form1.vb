@@ -59,7 +59,7 @@ Partial Class Form1
     ''' the pressed button's 1-based Sequence.
     ''' </summary>
     Private buttonDown As Boolean = False
-    Private buttonMoving As Boolean = True
+    Private buttonMoving As Boolean = False
     Private buttonSequence As Integer = -1
     Private Const MF_SEPARATOR As Integer = &H800
     Private Const MF_BYPOSITION As Integer = &H400

@@ -46,7 +46,7 @@ Public Class JobsTests
 
     <Fact>
     Public Sub CloseSavesWhatTheNextStartLoads()
-        File.WriteAllLines("MixWButtons.ini", {"[Config]", "KeepOnTop=False", "LockDialogDimensions=True", "ButtonWidth=80"})
+        File.WriteAllLines("MixWButtons.ini", {"[MB3]", "MB3Label=Old", "[Config]", "KeepOnTop=False", "LockDialogDimensions=True", "ButtonWidth=80"})
         Dim serif As New Font(FontFamily.GenericSerif, 10, FontStyle.Bold)
         Panel.Run(Sub(form)
                       form.Location = New Point(150, 120)
@@ -158,6 +158,10 @@ Public Class JobsTests
     <Fact>
     Public Sub HoldAndReleaseMovesAButton()
         Panel.Run(Sub(form)
+                      ' Released before the drag timer ticks: a click, not a move.
+                      Mouse(Form1.myButtons(4), "OnMouseDown", MouseButtons.Left, 5, 5)
+                      Mouse(Form1.myButtons(4), "OnMouseUp", MouseButtons.Left, 145 - 100, 22 - 45)
+                      Assert.Equal("Macro1", Form1.myButtons(1).Label)
                       ' Backwards, from cell 4 onto cell 1: the contents between shift forwards.
                       Drag(Form1.myButtons(4), New Point(145, 22))
                       Assert.Equal({"Macro0", "Macro4", "Macro1", "Macro2", "Macro3", "Macro5"}, Labels(6))
