@@ -1,12 +1,15 @@
 ''' <summary>
-''' Settings file in the usual INI text: [Section] lines and key=value lines. Every read looks at
-''' the file as it is, and every WriteString reaches the file at once, keeping all other lines.
+''' Settings file in the usual INI text: [Section] lines and key=value lines. The file is read
+''' once, when the IniFile is made, and every WriteString reaches the file at once, keeping all
+''' other lines.
 ''' </summary>
 Public Class IniFile
     Private ReadOnly path As String
+    Private ReadOnly lines As New List(Of String)
 
     Public Sub New(ByVal path As String)
         Me.path = path
+        If File.Exists(path) Then lines.AddRange(File.ReadAllLines(path))
     End Sub
 
     ''' <summary>
@@ -14,8 +17,7 @@ Public Class IniFile
     ''' quotes (", ' or Chr(0)) is removed, as WriteIniFile wraps each macro in one.
     ''' </summary>
     Public Function GetString(ByVal section As String, ByVal key As String, ByVal [default] As String) As String
-        Dim lines As List(Of String) = ReadLines()
-        Dim index As Integer = FindKey(lines, section, key, Nothing)
+        Dim index As Integer = FindKey(section, key, Nothing)
         If index < 0 Then Return [default]
         Dim value As String = lines(index).Substring(lines(index).IndexOf("=") + 1).Trim()
         If value.Length >= 2 AndAlso value(0) = value(value.Length - 1) AndAlso (value(0) = Chr(34) Or value(0) = Chr(39) Or value(0) = Chr(0)) Then
@@ -35,9 +37,8 @@ Public Class IniFile
     ''' the end of the file.
     ''' </summary>
     Public Sub WriteString(ByVal section As String, ByVal key As String, ByVal value As String)
-        Dim lines As List(Of String) = ReadLines()
         Dim sectionEnd As Integer
-        Dim index As Integer = FindKey(lines, section, key, sectionEnd)
+        Dim index As Integer = FindKey(section, key, sectionEnd)
         If index >= 0 Then
             lines(index) = key & "=" & value
         ElseIf sectionEnd >= 0 Then
@@ -49,16 +50,11 @@ Public Class IniFile
         File.WriteAllLines(path, lines.ToArray())
     End Sub
 
-    Private Function ReadLines() As List(Of String)
-        If Not File.Exists(path) Then Return New List(Of String)
-        Return New List(Of String)(File.ReadAllLines(path))
-    End Function
-
     ''' <summary>
     ''' Returns the line of the key in the section, or -1. sectionEnd is the line after the
     ''' section's last non-blank line, or -1 when the section is missing. Names ignore case.
     ''' </summary>
-    Private Function FindKey(ByVal lines As List(Of String), ByVal section As String, ByVal key As String, ByRef sectionEnd As Integer) As Integer
+    Private Function FindKey(ByVal section As String, ByVal key As String, ByRef sectionEnd As Integer) As Integer
         Dim inSection As Boolean = False
         sectionEnd = -1
         For i As Integer = 0 To lines.Count - 1
