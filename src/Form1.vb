@@ -64,11 +64,11 @@ Partial Class Form1
     Private Const MF_SEPARATOR As Integer = &H800
     Private Const MF_BYPOSITION As Integer = &H400
     Private Const WM_SYSCOMMAND As Integer = &H112
-    <DllImport("user32.dll", EntryPoint:="GetSystemMenu", CallingConvention:=CallingConvention.Cdecl)> _
+    <DllImport("user32.dll", EntryPoint:="GetSystemMenu")> _
     Private Shared Function GetSystemMenu(ByVal hWnd As IntPtr, ByVal bRevert As Boolean) As IntPtr
     End Function
 
-    <DllImport("user32", EntryPoint:="InsertMenu", CallingConvention:=CallingConvention.Cdecl)> _
+    <DllImport("user32", EntryPoint:="InsertMenu")> _
     Private Shared Function InsertMenu(ByVal hMenu As IntPtr, ByVal uPosition As Integer, ByVal uFlags As Integer, _
        ByVal uIDNewItem As IntPtr, ByVal lpNewItem As String) As Boolean
     End Function
@@ -237,6 +237,7 @@ Partial Class Form1
                     aButton.Visible = Not aButton.Hidden
                     aButton.Enabled = True
                 End If
+                configForm.Dispose()
 
 
             End If
@@ -295,7 +296,7 @@ Partial Class Form1
     ''' <summary>
     ''' Uses the first button's size plus a 10 px gap as the grid cell. With Width 300 and 90x25
     ''' buttons, a release at (150, 40) gives column (150+10)\100 = 1, row 40\35 = 1 and sequence
-    ''' 1*3+1 = 4. Returns -1 when the point lies beyond the form.
+    ''' 1*3+1 = 4. Returns -1 when the point lies beyond the form or names no button.
     ''' </summary>
     Private Function getSequenceFromXY(ByVal InX As Integer, ByVal InY As Integer) As Integer
         Dim aButton As MixButton = myButtons.Item(0)
@@ -304,12 +305,13 @@ Partial Class Form1
             getSequenceFromXY = -1
             Exit Function
         End If
-        ' Assigning the result of / to an Integer rounds to nearest even rather than truncating:
-        ' 350/100 gives 4, 250/100 gives 2.
-        Dim buttonsPerRow As Integer = Me.Width / (aButton.Width + 10)
+        ' As many as ArrangeButtons fits in a row, a button and its 10 px gap each, the last one
+        ' without its gap: (350+10)\100 gives 3.
+        Dim buttonsPerRow As Integer = (Me.Width + 10) \ (aButton.Width + 10)
         Dim displayColumn As Integer = Math.Floor(InX / (aButton.Width + 10))
         Dim displayRow As Integer = Math.Floor(InY / (aButton.Height + 10))
-        If displayRow >= 0 And displayColumn >= 0 Then
+        ' Right of the last column or below the last button there is no button to move to.
+        If displayRow >= 0 And displayColumn >= 0 And displayColumn < buttonsPerRow And displayRow * buttonsPerRow + displayColumn < myButtons.Count Then
             Dim newSequence As Integer = (displayRow) * buttonsPerRow + displayColumn
             getSequenceFromXY = newSequence
             Exit Function
@@ -320,20 +322,19 @@ Partial Class Form1
     End Function
 
     ''' <summary>
-    ''' Hidden buttons are invisible, so a right click on their empty cell reaches the form. Row 0
-    ''' is ignored and the index is (row - 1) * buttonsPerRow + column, with / rounding as in
-    ''' getSequenceFromXY.
+    ''' Hidden buttons are invisible, so a right click on their empty cell reaches the form. Row
+    ''' and column truncate, and the index is row * buttonsPerRow + column, as in getSequenceFromXY.
     ''' </summary>
     Private Sub Form1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Right Then
             Dim aButton As MixButton = myButtons.Item(0)
             Dim iWidth As Integer = aButton.Width
             Dim iHeight As Integer = aButton.Height
-            Dim buttonsPerRow As Integer = Me.Width / (iWidth + 10)
-            Dim displayColumn As Integer = e.Location.X / (iWidth + 10)
-            Dim displayRow As Integer = e.Location.Y / (iHeight + 10)
-            If displayRow <> 0 And displayColumn >= 0 Then
-                Dim clickedButtonSequence As Integer = (displayRow - 1) * buttonsPerRow + displayColumn
+            Dim buttonsPerRow As Integer = (Me.Width + 10) \ (iWidth + 10)
+            Dim displayColumn As Integer = e.Location.X \ (iWidth + 10)
+            Dim displayRow As Integer = e.Location.Y \ (iHeight + 10)
+            If displayRow >= 0 And displayColumn >= 0 And displayColumn < buttonsPerRow And displayRow * buttonsPerRow + displayColumn < myButtons.Count Then
+                Dim clickedButtonSequence As Integer = displayRow * buttonsPerRow + displayColumn
                 If myButtons.Item(clickedButtonSequence).Hidden Then
                     myButtons.Item(clickedButtonSequence).Hidden = False
                     myButtons.Item(clickedButtonSequence).Visible = True
@@ -516,7 +517,11 @@ Partial Class Form1
                 macroPath = tempMacroPath
             End If
             ArrangeButtons(myButtons)
+        ElseIf keepOnTop Then
+            ' ArrangeButtons restores TopMost after OK; after Cancel it is restored here.
+            Me.TopMost = True
         End If
+        configDlg.Dispose()
 
     End Sub
 
@@ -727,6 +732,7 @@ Partial Class Form1
         clickedButtonCopy.ForeColor = myButtons.Item(fromSequence).ForeColor
         clickedButtonCopy.BackColor = myButtons.Item(fromSequence).BackColor
         clickedButtonCopy.Hidden = myButtons.Item(fromSequence).Hidden
+        clickedButtonCopy.CloseSubRx = myButtons.Item(fromSequence).CloseSubRx
         clickedButtonCopy.Visible = myButtons.Item(fromSequence).Visible
         Dim i As Integer = 0
         ' Dragging backwards, from 5 to 2, copies 4 into 5, 3 into 4, 2 into 3, then the saved
@@ -739,6 +745,7 @@ Partial Class Form1
                 myButtons.Item(i).ForeColor = myButtons.Item(i - 1).ForeColor
                 myButtons.Item(i).BackColor = myButtons.Item(i - 1).BackColor
                 myButtons.Item(i).Hidden = myButtons.Item(i - 1).Hidden
+                myButtons.Item(i).CloseSubRx = myButtons.Item(i - 1).CloseSubRx
                 myButtons.Item(i).Visible = myButtons.Item(i - 1).Visible
             Next
             myButtons.Item(toSequence).Text = clickedButtonCopy.Text
@@ -748,6 +755,7 @@ Partial Class Form1
             myButtons.Item(toSequence).ForeColor = clickedButtonCopy.ForeColor
             myButtons.Item(toSequence).BackColor = clickedButtonCopy.BackColor
             myButtons.Item(toSequence).Hidden = clickedButtonCopy.Hidden
+            myButtons.Item(toSequence).CloseSubRx = clickedButtonCopy.CloseSubRx
             myButtons.Item(toSequence).Visible = clickedButtonCopy.Visible
         Else
             ' Dragging forwards, from 2 to 5, copies 3 into 2 and 4 into 3, then the saved copy
@@ -759,6 +767,7 @@ Partial Class Form1
                 myButtons.Item(i - 1).ForeColor = myButtons.Item(i).ForeColor
                 myButtons.Item(i - 1).BackColor = myButtons.Item(i).BackColor
                 myButtons.Item(i - 1).Hidden = myButtons.Item(i).Hidden
+                myButtons.Item(i - 1).CloseSubRx = myButtons.Item(i).CloseSubRx
                 myButtons.Item(i - 1).Visible = myButtons.Item(i).Visible
             Next
             myButtons.Item(toSequence - 1).Text = clickedButtonCopy.Text
@@ -768,6 +777,7 @@ Partial Class Form1
             myButtons.Item(toSequence - 1).ForeColor = clickedButtonCopy.ForeColor
             myButtons.Item(toSequence - 1).BackColor = clickedButtonCopy.BackColor
             myButtons.Item(toSequence - 1).Hidden = clickedButtonCopy.Hidden
+            myButtons.Item(toSequence - 1).CloseSubRx = clickedButtonCopy.CloseSubRx
             myButtons.Item(toSequence - 1).Visible = clickedButtonCopy.Visible
         End If
     End Sub

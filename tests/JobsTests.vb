@@ -145,6 +145,17 @@ Public Class JobsTests
                       Mouse(form, "OnMouseDown", MouseButtons.Right, 145, 57)
                       Assert.True(Form1.myButtons(4).Visible)
                       Assert.False(Form1.myButtons(4).Hidden)
+                      ' The right half and the top of a cell name that cell too.
+                      Form1.myButtons(7).Hidden = True
+                      Form1.myButtons(7).Visible = False
+                      Mouse(form, "OnMouseDown", MouseButtons.Right, 170, 80)
+                      Assert.True(Form1.myButtons(7).Visible)
+                      ' Right of the last column or below the last button there is no cell.
+                      form.Size = New Size(950, 560)
+                      Form1.myButtons(9).Hidden = True
+                      Mouse(form, "OnMouseDown", MouseButtons.Right, 920, 22)
+                      Mouse(form, "OnMouseDown", MouseButtons.Right, 50, 500)
+                      Assert.True(Form1.myButtons(9).Hidden)
                   End Sub)
     End Sub
 
@@ -163,14 +174,25 @@ Public Class JobsTests
                       Mouse(Form1.myButtons(4), "OnMouseUp", MouseButtons.Left, 145 - 100, 22 - 45)
                       Assert.Equal("Macro1", Form1.myButtons(1).Label)
                       ' Backwards, from cell 4 onto cell 1: the contents between shift forwards.
+                      Form1.myButtons(4).CloseSubRx = True
                       Drag(Form1.myButtons(4), New Point(145, 22))
                       Assert.Equal({"Macro0", "Macro4", "Macro1", "Macro2", "Macro3", "Macro5"}, Labels(6))
+                      Assert.Equal({False, True, False, False, False}, Form1.myButtons.Cast(Of Form1.MixButton)().Take(5).Select(Function(b) b.CloseSubRx))
                       ' Forwards, from cell 1 onto cell 4: it lands before that cell.
                       Drag(Form1.myButtons(1), New Point(145, 57))
                       Assert.Equal({"Macro0", "Macro1", "Macro2", "Macro4", "Macro3", "Macro5"}, Labels(6))
                       ' A release outside the panel moves nothing.
                       Drag(Form1.myButtons(0), New Point(form.Width + 50, 22))
                       Assert.Equal({"Macro0", "Macro1", "Macro2", "Macro4", "Macro3", "Macro5"}, Labels(6))
+                      ' At 350 px three buttons still fit a row: cell 4 is the second of the second row.
+                      form.Width = 350
+                      Drag(Form1.myButtons(0), New Point(145, 57))
+                      Assert.Equal({"Macro1", "Macro2", "Macro4", "Macro0", "Macro3", "Macro5"}, Labels(6))
+                      ' Below the last button, or right of the last column, there is no cell.
+                      form.Size = New Size(950, 560)
+                      Drag(Form1.myButtons(0), New Point(50, 500))
+                      Drag(Form1.myButtons(0), New Point(920, 22))
+                      Assert.Equal({"Macro1", "Macro2", "Macro4", "Macro0", "Macro3", "Macro5"}, Labels(6))
                   End Sub)
     End Sub
 
