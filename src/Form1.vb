@@ -211,7 +211,7 @@ Partial Class Form1
         ''' A left press starts a 750 ms timer. Only if the button is still held when the timer
         ''' ticks does the release become a move. A right press opens the button editor.
         ''' </summary>
-        Private Sub MixButtonRightClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
+        Private Sub MixButtonMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
             If e.Button <> MouseButtons.Right Then
                 Form1.buttonSequence = Sequence
                 Form1.buttonDown = True
@@ -395,17 +395,17 @@ Partial Class Form1
     ''' Returns False to stop enumeration at the first top-level window whose title ends with "-
     ''' MixW", and records its handle. Titles are read into 255 characters at most.
     ''' </summary>
-    Function myCallback(ByVal lhWnd As Integer, ByVal lParam As Integer) As Boolean
+    Function mixWindowCallback(ByVal lhWnd As Integer, ByVal lParam As Integer) As Boolean
         Dim name As New StringBuilder(255)
         Dim nameLength As Integer = GetWindowText(lhWnd, name, 255)
-        myCallback = True
+        mixWindowCallback = True
         Dim nameString As String = name.ToString()
         ' Titles of 6 characters or fewer would make the Substring start negative.
         If nameLength > 6 Then
             If nameString.Substring(nameString.Length - 6) = "- MixW" Then
                 Dim result As Integer = SetForegroundWindow(lhWnd)
                 mixWindow = lhWnd
-                myCallback = False
+                mixWindowCallback = False
             End If
         End If
     End Function
@@ -427,9 +427,9 @@ Partial Class Form1
         End If
         Err.Number = 0
         'DECLARACION DE VARIABLES LOCALES
-        Dim lpParamList As Integer = 0
-        lpParamList = GetDesktopWindow()
-        Dim lRetVal As Integer = EnumChildWindows(lpParamList, AddressOf myCallback, 0)
+        Dim desktopWindow As Integer = 0
+        desktopWindow = GetDesktopWindow()
+        Dim lRetVal As Integer = EnumChildWindows(desktopWindow, AddressOf mixWindowCallback, 0)
         ' mixWindow stays 0 unless a matching window was found. The exit timer and focus return
         ' then have nothing to act on.
         If lRetVal = 0 And mixWindow = 0 Then
@@ -599,7 +599,7 @@ Partial Class Form1
         End If
         Dim inifile As IniFile = New IniFile(MacroPathToRead)
         Dim buttonIndex As Integer = 0
-        Dim IsObsoleteFile As Boolean
+        Dim hasButtonSection As Boolean
         Dim newButtonFontName As String
         Dim newButtonFontSize As String
         Dim newButtonFontStyle As String
@@ -608,15 +608,15 @@ Partial Class Form1
         Dim newButtonFontSizeFloat As Single
         Dim newButtonFontStyleInt As FontStyle
         For Each aButton In myButtons
-            IsObsoleteFile = True
+            hasButtonSection = True
             aButton.Label = inifile.GetString("MB" & buttonIndex.ToString(), "MB" & buttonIndex.ToString() & "Label", "")
             ' A button whose label is empty in MB<n> falls back to the Macros section and gets the
             ' label Macro<n> when none is there.
             If aButton.Label = "" Then
-                IsObsoleteFile = False
+                hasButtonSection = False
                 aButton.Label = inifile.GetString("Macros", "MB" & buttonIndex.ToString() & "Label", "Macro" & buttonIndex.ToString())
             End If
-            If IsObsoleteFile Then
+            If hasButtonSection Then
                 aButton.MacroText = inifile.GetString("MB" + buttonIndex.ToString(), "MB" + buttonIndex.ToString() + "Text", "")
                 aButton.Hidden = inifile.GetString("MB" & buttonIndex.ToString(), "MB" & buttonIndex.ToString() & "Hidden", "False")
                 aButton.CloseSubRx = inifile.GetString("MB" & buttonIndex.ToString(), "MB" & buttonIndex.ToString() & "CloseSubRx", "False")
@@ -690,7 +690,7 @@ Partial Class Form1
         inifile = Nothing
         inifile = New IniFile(macroPath)
         Dim aButton As MixButton
-        Dim buttonSequence As Integer = 0
+        Dim buttonIndex As Integer = 0
         Dim chrEndQuote, chrIsQuote As String
         Dim strConvertedMacro As String
         For Each aButton In myButtons
@@ -704,16 +704,16 @@ Partial Class Form1
                     chrEndQuote = Chr(0)
                 End If
             End If
-            inifile.WriteString("MB" & buttonSequence.ToString, "MB" & buttonSequence.ToString & "Text", chrEndQuote & aButton.MacroText & chrEndQuote)
-            inifile.WriteString("MB" & buttonSequence.ToString, "MB" & buttonSequence.ToString & "Label", aButton.Label)
-            inifile.WriteString("MB" & buttonSequence.ToString, "MB" & buttonSequence.ToString & "Color", aButton.BackColor.ToArgb())
-            inifile.WriteString("MB" & buttonSequence.ToString, "MB" & buttonSequence.ToString & "FontSize", aButton.Font.Size.ToString())
-            inifile.WriteString("MB" & buttonSequence.ToString, "MB" & buttonSequence.ToString & "FontName", aButton.Font.Name.ToString())
-            inifile.WriteString("MB" & buttonSequence.ToString, "MB" & buttonSequence.ToString & "FontStyle", CType(aButton.Font.Style, Integer))
-            inifile.WriteString("MB" & buttonSequence.ToString, "MB" & buttonSequence.ToString & "FontColor", aButton.ForeColor.ToArgb())
-            inifile.WriteString("MB" & buttonSequence.ToString, "MB" & buttonSequence.ToString & "Hidden", aButton.Hidden)
-            inifile.WriteString("MB" & buttonSequence.ToString, "MB" & buttonSequence.ToString & "CloseSubRx", aButton.CloseSubRx)
-            buttonSequence += 1
+            inifile.WriteString("MB" & buttonIndex.ToString, "MB" & buttonIndex.ToString & "Text", chrEndQuote & aButton.MacroText & chrEndQuote)
+            inifile.WriteString("MB" & buttonIndex.ToString, "MB" & buttonIndex.ToString & "Label", aButton.Label)
+            inifile.WriteString("MB" & buttonIndex.ToString, "MB" & buttonIndex.ToString & "Color", aButton.BackColor.ToArgb())
+            inifile.WriteString("MB" & buttonIndex.ToString, "MB" & buttonIndex.ToString & "FontSize", aButton.Font.Size.ToString())
+            inifile.WriteString("MB" & buttonIndex.ToString, "MB" & buttonIndex.ToString & "FontName", aButton.Font.Name.ToString())
+            inifile.WriteString("MB" & buttonIndex.ToString, "MB" & buttonIndex.ToString & "FontStyle", CType(aButton.Font.Style, Integer))
+            inifile.WriteString("MB" & buttonIndex.ToString, "MB" & buttonIndex.ToString & "FontColor", aButton.ForeColor.ToArgb())
+            inifile.WriteString("MB" & buttonIndex.ToString, "MB" & buttonIndex.ToString & "Hidden", aButton.Hidden)
+            inifile.WriteString("MB" & buttonIndex.ToString, "MB" & buttonIndex.ToString & "CloseSubRx", aButton.CloseSubRx)
+            buttonIndex += 1
         Next
         inifile = Nothing
     End Sub
@@ -789,9 +789,9 @@ Partial Class Form1
     Public Sub CloseSubReceiveWindows()
 
         Dim lpWindowState As Integer = 0
-        Dim lpParamList As Integer = 0
-        lpParamList = GetDesktopWindow()
-        Dim lRetVal As Integer = EnumChildWindows(lpParamList, AddressOf mySubwindowCallback, 0)
+        Dim desktopWindow As Integer = 0
+        desktopWindow = GetDesktopWindow()
+        Dim lRetVal As Integer = EnumChildWindows(desktopWindow, AddressOf mySubwindowCallback, 0)
 
     End Sub
 
@@ -812,7 +812,7 @@ Partial Class Form1
     ''' Turns the hold into a move and shows the move cursor. The timer keeps ticking until Up
     ''' disables it.
     ''' </summary>
-    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DragTimer.Tick
+    Private Sub DragTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DragTimer.Tick
         If buttonDown Then
             buttonMoving = True
             Me.Cursor = Cursors.SizeAll
