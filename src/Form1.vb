@@ -164,10 +164,8 @@ Partial Class Form1
 
         End Sub
         Private Sub MixButtonClick(ByVal sender As Object, ByVal e As System.EventArgs)
-            ' Look up the position of the button we clicked in the collection
             Dim aButton As MixButton = sender
-            Dim s As String = aButton.MacroText
-            mixw.ExecuteMacros(s)
+            mixw.ExecuteMacros(aButton.MacroText)
             If Form1.returnFocus Then
                 ' Returns focus to the window found at startup so typing goes there.
                 Form1.SetForegroundWindow(Form1.mixWindow)
@@ -312,8 +310,7 @@ Partial Class Form1
         Dim displayRow As Integer = Math.Floor(InY / (aButton.Height + 10))
         ' Right of the last column or below the last button there is no button to move to.
         If displayRow >= 0 And displayColumn >= 0 And displayColumn < buttonsPerRow And displayRow * buttonsPerRow + displayColumn < myButtons.Count Then
-            Dim newSequence As Integer = (displayRow) * buttonsPerRow + displayColumn
-            getSequenceFromXY = newSequence
+            getSequenceFromXY = displayRow * buttonsPerRow + displayColumn
             Exit Function
         End If
 
@@ -403,7 +400,7 @@ Partial Class Form1
         ' Titles of 6 characters or fewer would make the Substring start negative.
         If nameLength > 6 Then
             If nameString.Substring(nameString.Length - 6) = "- MixW" Then
-                Dim result As Integer = SetForegroundWindow(lhWnd)
+                SetForegroundWindow(lhWnd)
                 mixWindow = lhWnd
                 mixWindowCallback = False
             End If
@@ -427,8 +424,7 @@ Partial Class Form1
         End If
         Err.Number = 0
         'DECLARACION DE VARIABLES LOCALES
-        Dim desktopWindow As Integer = 0
-        desktopWindow = GetDesktopWindow()
+        Dim desktopWindow As Integer = GetDesktopWindow()
         Dim lRetVal As Integer = EnumChildWindows(desktopWindow, AddressOf mixWindowCallback, 0)
         ' mixWindow stays 0 unless a matching window was found. The exit timer and focus return
         ' then have nothing to act on.
@@ -620,7 +616,7 @@ Partial Class Form1
                 aButton.MacroText = inifile.GetString("MB" + buttonIndex.ToString(), "MB" + buttonIndex.ToString() + "Text", "")
                 aButton.Hidden = inifile.GetString("MB" & buttonIndex.ToString(), "MB" & buttonIndex.ToString() & "Hidden", "False")
                 aButton.CloseSubRx = inifile.GetString("MB" & buttonIndex.ToString(), "MB" & buttonIndex.ToString() & "CloseSubRx", "False")
-                newButtonFontName = inifile.GetString("MB" & buttonIndex.ToString(), "MB" & buttonIndex.ToString() & "FontName", defaultButtonFont.Name.ToString())
+                newButtonFontName = inifile.GetString("MB" & buttonIndex.ToString(), "MB" & buttonIndex.ToString() & "FontName", defaultButtonFont.Name)
                 newButtonFontSize = inifile.GetString("MB" & buttonIndex.ToString(), "MB" & buttonIndex.ToString() & "FontSize", defaultButtonFont.Size.ToString())
                 newButtonFontStyle = inifile.GetString("MB" & buttonIndex.ToString(), "MB" & buttonIndex.ToString() & "FontStyle", CType(defaultButtonFont.Style, Integer))
                 ' Colors are stored as signed ARGB integers. Color.Black is -16777216.
@@ -630,7 +626,7 @@ Partial Class Form1
                 aButton.MacroText = inifile.GetString("Macros", "MB" + buttonIndex.ToString() + "Text", "")
                 aButton.Hidden = inifile.GetString("Macros", "MB" & buttonIndex.ToString() & "Hidden", "False")
                 aButton.CloseSubRx = inifile.GetString("Macros", "MB" & buttonIndex.ToString() & "CloseSubRx", "False")
-                newButtonFontName = inifile.GetString("Macros", "MB" & buttonIndex.ToString() & "FontName", defaultButtonFont.Name.ToString())
+                newButtonFontName = inifile.GetString("Macros", "MB" & buttonIndex.ToString() & "FontName", defaultButtonFont.Name)
                 newButtonFontSize = inifile.GetString("Macros", "MB" & buttonIndex.ToString() & "FontSize", defaultButtonFont.Size.ToString())
                 newButtonFontStyle = inifile.GetString("Macros", "MB" & buttonIndex.ToString() & "FontStyle", CType(defaultButtonFont.Style, Integer))
                 aButton.ForeColor = Color.FromArgb(inifile.GetString("Macros", "MB" & buttonIndex.ToString() & "FontColor", defaultLabelColor.ToArgb()))
@@ -691,10 +687,8 @@ Partial Class Form1
         inifile = New IniFile(macroPath)
         Dim aButton As MixButton
         Dim buttonIndex As Integer = 0
-        Dim chrEndQuote, chrIsQuote As String
-        Dim strConvertedMacro As String
+        Dim chrEndQuote As String
         For Each aButton In myButtons
-            strConvertedMacro = aButton.MacroText
             ' The quote character is chosen so it does not occur in the macro: double quote by
             ' default, single quote if the macro has a double quote, Chr(0) if it has both.
             chrEndQuote = Chr(34)
@@ -708,7 +702,7 @@ Partial Class Form1
             inifile.WriteString("MB" & buttonIndex.ToString, "MB" & buttonIndex.ToString & "Label", aButton.Label)
             inifile.WriteString("MB" & buttonIndex.ToString, "MB" & buttonIndex.ToString & "Color", aButton.BackColor.ToArgb())
             inifile.WriteString("MB" & buttonIndex.ToString, "MB" & buttonIndex.ToString & "FontSize", aButton.Font.Size.ToString())
-            inifile.WriteString("MB" & buttonIndex.ToString, "MB" & buttonIndex.ToString & "FontName", aButton.Font.Name.ToString())
+            inifile.WriteString("MB" & buttonIndex.ToString, "MB" & buttonIndex.ToString & "FontName", aButton.Font.Name)
             inifile.WriteString("MB" & buttonIndex.ToString, "MB" & buttonIndex.ToString & "FontStyle", CType(aButton.Font.Style, Integer))
             inifile.WriteString("MB" & buttonIndex.ToString, "MB" & buttonIndex.ToString & "FontColor", aButton.ForeColor.ToArgb())
             inifile.WriteString("MB" & buttonIndex.ToString, "MB" & buttonIndex.ToString & "Hidden", aButton.Hidden)
@@ -749,7 +743,6 @@ Partial Class Form1
                 myButtons.Item(i).Visible = myButtons.Item(i - 1).Visible
             Next
             myButtons.Item(toSequence).Text = clickedButtonCopy.Text
-            myButtons.Item(toSequence).Text = clickedButtonCopy.Text
             myButtons.Item(toSequence).MacroText = clickedButtonCopy.MacroText
             myButtons.Item(toSequence).Font = clickedButtonCopy.Font
             myButtons.Item(toSequence).ForeColor = clickedButtonCopy.ForeColor
@@ -771,7 +764,6 @@ Partial Class Form1
                 myButtons.Item(i - 1).Visible = myButtons.Item(i).Visible
             Next
             myButtons.Item(toSequence - 1).Text = clickedButtonCopy.Text
-            myButtons.Item(toSequence - 1).Text = clickedButtonCopy.Text
             myButtons.Item(toSequence - 1).MacroText = clickedButtonCopy.MacroText
             myButtons.Item(toSequence - 1).Font = clickedButtonCopy.Font
             myButtons.Item(toSequence - 1).ForeColor = clickedButtonCopy.ForeColor
@@ -788,10 +780,7 @@ Partial Class Form1
     ''' </summary>
     Public Sub CloseSubReceiveWindows()
 
-        Dim lpWindowState As Integer = 0
-        Dim desktopWindow As Integer = 0
-        desktopWindow = GetDesktopWindow()
-        Dim lRetVal As Integer = EnumChildWindows(desktopWindow, AddressOf mySubwindowCallback, 0)
+        EnumChildWindows(GetDesktopWindow(), AddressOf mySubwindowCallback, 0)
 
     End Sub
 
@@ -803,7 +792,7 @@ Partial Class Form1
         If nameLength > 6 Then
             ' In Like, * matches any run of characters, including none.
             If nameString Like "RX (*) - *" Then
-                Dim value As Integer = PostMessage(lhWnd, WM_CLOSE, 0, 0)
+                PostMessage(lhWnd, WM_CLOSE, 0, 0)
             End If
         End If
     End Function
@@ -820,8 +809,6 @@ Partial Class Form1
     End Sub
 
     Public Function Version() As String
-        Version = ""
-        Dim counter As Integer = 0
         Version = System.Windows.Forms.Application.ProductVersion
         Version = Version.Substring(0, Version.IndexOf(".", Version.IndexOf(".") + 1))
     End Function
@@ -834,8 +821,7 @@ Partial Class Form1
     Private Sub MixWExitTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MixWExitTimer.Tick
         If mixWindow = 0 Then
         Else
-            Dim x As Integer = GetWindowTextLength(mixWindow)
-            If x = 0 Then
+            If GetWindowTextLength(mixWindow) = 0 Then
                 Me.Close()
             End If
         End If
